@@ -308,6 +308,7 @@ error1:
                     ' With only the constant term there is nothing to choose, so no parameter is
                     ' dropped and one estimation runs.
                     Ndel = 0
+                    redimN = dimN - Ndel
                     ReDim DEL(Ndel)
                     sel = 2
                 End If

@@ -1,0 +1,59 @@
+Imports System.Reflection
+
+''' <summary>
+''' Answers the dialogs and message boxes that the program opens while a test drives it: a timer
+''' on the test's thread hands each newly shown form to the next answer, in order, and keeps the
+''' text of every form it saw.
+''' </summary>
+Friend Class Dialogs
+    Implements IDisposable
+
+    Private ReadOnly timer As New Timer With {.Interval = 50}
+    Private ReadOnly answers As Queue(Of Action(Of Form))
+    Private ReadOnly known As New HashSet(Of Form)
+    ''' <summary>The title and texts of each form answered, in order.</summary>
+    Public ReadOnly Seen As New List(Of String)
+
+    Public Sub New(ByVal ParamArray answers() As Action(Of Form))
+        For Each f As Form In Application.OpenForms
+            known.Add(f)
+        Next
+        Me.answers = New Queue(Of Action(Of Form))(answers)
+        AddHandler timer.Tick, AddressOf Tick
+        timer.Start()
+    End Sub
+
+    Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If known.Contains(f) OrElse Not f.Visible Then Continue For
+            known.Add(f)
+            Dim texts = f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).
+                Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))
+            Seen.Add(f.Text & "|" & String.Join("|", texts))
+            If answers.Count > 0 Then answers.Dequeue()(f) Else f.Close()
+        Next
+    End Sub
+
+    ''' <summary>Clicks the button with this text on the form.</summary>
+    Public Shared Function Click(ByVal text As String) As Action(Of Form)
+        Return Sub(f) Find(f, text).PerformClick()
+    End Function
+
+    ''' <summary>Closes the form with this result, as its button would.</summary>
+    Public Shared Function Answer(ByVal result As DialogResult) As Action(Of Form)
+        Return Sub(f) f.DialogResult = result
+    End Function
+
+    Public Shared Function Find(ByVal parent As Control, ByVal text As String) As Button
+        For Each c As Control In parent.Controls
+            If TypeOf c Is Button AndAlso c.Text = text Then Return CType(c, Button)
+            Dim inner As Button = Find(c, text)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+End Class
