@@ -28,10 +28,11 @@ Public Class MainForm
     Dim OPTBETA(,) As Double
 
     Private Sub ReDimMMAX()
-        ' ReDim drops earlier contents. Every factor starts unrestricted and the constant's output
-        ' value is 1.
+        ' ReDim drops earlier contents, so the output conditions of an earlier sheet are no longer
+        ' restored. Every factor starts unrestricted and the constant's output value is 1.
         ReDim Sign(MMAX - 2), MaxX(MMAX), MinX(MMAX), FactorName(MMAX - 1), outputX(MMAX)
         outputX(1) = 1
+        bl出力条件 = False
         Dim i As Integer
         For i = 0 To MMAX - 2
             Sign(i) = "制限なし"

@@ -52,9 +52,6 @@ Partial Public Class 出力条件
 
         Else    '出力条件のデフォルトは、TermInterval＝１年
             Me.lb_interval.Text = CStr(1)
-            ' Once set, later openings restore outputZ, NTerm and outputX, even if this dialog is
-            ' cancelled.
-            bl出力条件 = True
         End If
 
     End Sub
@@ -214,6 +211,8 @@ Partial Public Class 出力条件
             ' than one slider step.
             outputX(i + 2) = CDbl(CStr(Me.MyTextBox(i).Text))
         Next
+        ' Once set, later openings restore outputZ, NTerm and outputX.
+        bl出力条件 = True
 
         ' Setting DialogResult closes the modal dialog with OK.
         DialogResult = System.Windows.Forms.DialogResult.OK     '2004.11.1変更

@@ -99,7 +99,7 @@ Namespace MSChart20Lib
         Friend ReadOnly RowLabels As New Dictionary(Of Integer, String)
         Public Property ColumnLabel(ByVal column As Integer, ByVal labelIndex As Integer) As String
             Get
-                Return If(ColumnLabels.ContainsKey(column), ColumnLabels(column), "C" & column)
+                Return If(ColumnLabels.ContainsKey(column), ColumnLabels(column), "")
             End Get
             Set(ByVal value As String)
                 ColumnLabels(column) = value
@@ -107,7 +107,7 @@ Namespace MSChart20Lib
         End Property
         Public Property RowLabel(ByVal row As Integer, ByVal labelIndex As Integer) As String
             Get
-                Return If(RowLabels.ContainsKey(row), RowLabels(row), "R" & row)
+                Return If(RowLabels.ContainsKey(row), RowLabels(row), "")
             End Get
             Set(ByVal value As String)
                 RowLabels(row) = value

@@ -30,7 +30,9 @@ Friend Class Dialogs
             Dim texts = f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).
                 Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))
             Seen.Add(f.Text & "|" & String.Join("|", texts))
-            If answers.Count > 0 Then answers.Dequeue()(f) Else f.Close()
+            ' Run after this tick, so that a dialog the answer opens gets its own ticks.
+            Dim answer As Action(Of Form) = If(answers.Count > 0, answers.Dequeue(), Sub(x) x.Close())
+            f.BeginInvoke(answer, f)
         Next
     End Sub
 

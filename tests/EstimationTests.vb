@@ -136,6 +136,19 @@ Public Class EstimationTests
         End Using
     End Sub
 
+    ''' <summary>DEL numbers parameters rank by rank, (rank - 1) · MMAX + factor.</summary>
+    <Fact>
+    Public Sub ParameterTableMarksTheDroppedParameters()
+        JMAX = 4 : MMAX = 3 : FactorName = {"定数項", "交通量", "経過年"}
+        DEL = {0, 2, 4, 9} : Ndel = 3
+        Dim beta(3, 3), tv(3, 3) As Double
+        Using form As New MainForm
+            form.GetType().GetMethod("MakeParameterTable", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {beta, tv})
+            Dim marks = Parameters(form).Rows.Cast(Of DataRow).Select(Function(r) If(r("採用・不採用") = "採用", "o", "x"))
+            Assert.Equal("oxo" & "xoo" & "oox", String.Concat(marks))
+        End Using
+    End Sub
+
     ''' <summary>Reads the sheet and fills the arrays as 推計 does, then runs the search with these signs.</summary>
     Private Shared Function Search(ByVal rows As List(Of Double()), ByVal signs() As String, Optional ByRef seen As List(Of String) = Nothing) As 計算進捗状況
         Using form As New MainForm
