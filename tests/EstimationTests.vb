@@ -66,6 +66,19 @@ Public Class EstimationTests
     End Sub
 
     <Fact>
+    Public Sub CancelInTheProgressDialogGoesBackToStep1()
+        Using form As New MainForm
+            form.Show()
+            Input(form, WriteSheet(Headings, Simulate(1000, 7, Hazards)))
+            Using New Dialogs(Dialogs.Click("全自動"), Dialogs.Click("計算スタート"), Dialogs.Answer(DialogResult.OK), Dialogs.Click("キャンセル"))
+                form.bt_Estimate.PerformClick()
+            End Using
+            Assert.Equal("1100", Steps(form))
+            Assert.Equal("推計が可能です．", form.lb_State.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FactorChoiceFitsTheChosenParameters()
         Using form As New MainForm
             form.Show()
@@ -181,9 +194,8 @@ Public Class EstimationTests
 
     <Fact>
     Public Sub SearchWithNoSignificantTrialAnswersNo()
-        Dim few = {Record(1, 1, 1, 2, 5), Record(1, 2, 1, 4, 1), Record(2, 2, 1, 6, 3), Record(2, 3, 1, 8, 2), Record(3, 3, 1, 1, 4), Record(3, 4, 1, 3, 6)}
         Dim seen As List(Of String) = Nothing
-        Using progress = Search(few.ToList(), {"制限なし", "制限なし"}, seen)
+        Using progress = Search(Simulate(12, 1, Hazards), {"制限なし", "制限なし"}, seen)
             Assert.Equal(DialogResult.No, progress.DialogResult)
             Assert.Contains("300回中0回成功", seen.Single())
         End Using
