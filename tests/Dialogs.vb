@@ -24,14 +24,20 @@ Friend Class Dialogs
     End Sub
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+        Dim forms As List(Of Form)
+        Try
+            forms = Application.OpenForms.Cast(Of Form).ToList()
+        Catch ex As InvalidOperationException
+            Return ' the search's thread opened or closed a message box meanwhile; the next tick looks again
+        End Try
+        For Each f As Form In forms
             If known.Contains(f) OrElse Not f.Visible Then Continue For
             known.Add(f)
             Dim texts = f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance).
                 Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))
             Seen.Add(f.Text & "|" & String.Join("|", texts))
             ' Run after this tick, so that a dialog the answer opens gets its own ticks.
-            Dim answer As Action(Of Form) = If(answers.Count > 0, answers.Dequeue(), Sub(x) x.Close())
+            Dim answer As Action(Of Form) = If(answers.Count > 0, answers.Dequeue(), Sub(x) If x.Modal Then x.Close())
             f.BeginInvoke(answer, f)
         Next
     End Sub

@@ -43,9 +43,7 @@ Public Class EstimationTests
 
     <Fact>
     Public Sub FullSearchKeepsTheFactorsThatMatter()
-        Using form As New MainForm
-            form.Show()
-            Input(form, WriteSheet(Headings, Simulate(1000, 7, Hazards)))
+        Using form = Opened(WriteSheet(Headings, Simulate(1000, 7, Hazards)))
             Dim signs As Action(Of Form) = Sub(f)
                                                Dialogs.Find(f, "制限なし").PerformClick()
                                                Dialogs.Find(f, "計算スタート").PerformClick()
@@ -67,9 +65,7 @@ Public Class EstimationTests
 
     <Fact>
     Public Sub CancelInTheProgressDialogGoesBackToStep1()
-        Using form As New MainForm
-            form.Show()
-            Input(form, WriteSheet(Headings, Simulate(1000, 7, Hazards)))
+        Using form = Opened(WriteSheet(Headings, Simulate(1000, 7, Hazards)))
             Using New Dialogs(Dialogs.Click("全自動"), Dialogs.Click("計算スタート"), Dialogs.Answer(DialogResult.OK), Dialogs.Click("キャンセル"))
                 form.bt_Estimate.PerformClick()
             End Using
@@ -80,9 +76,7 @@ Public Class EstimationTests
 
     <Fact>
     Public Sub FactorChoiceFitsTheChosenParameters()
-        Using form As New MainForm
-            form.Show()
-            Input(form, WriteSheet(Headings, Simulate(1000, 7, Hazards)))
+        Using form = Opened(WriteSheet(Headings, Simulate(1000, 7, Hazards)))
             Dim drop経過年 As Action(Of Form) = Sub(f)
                                                    For iy = 0 To 2
                                                        CType(f.Controls("MyButton" & iy & "2"), Button).PerformClick()
@@ -105,9 +99,7 @@ Public Class EstimationTests
     <Fact>
     Public Sub FullSearchOnASheetWithoutFactorsFitsOneHazardPerRank()
         Dim constant(,) As Double = {{0.1, 0.2, 0.4}}
-        Using form As New MainForm
-            form.Show()
-            Input(form, WriteSheet(Headings.Take(3).ToArray, Simulate(600, 3, constant)))
+        Using form = Opened(WriteSheet(Headings.Take(3).ToArray, Simulate(600, 3, constant)))
             Using dialogs As New Dialogs(Dialogs.Click("全自動"), Dialogs.Answer(DialogResult.OK))
                 form.bt_Estimate.PerformClick()
                 AssertEstimated(form, dialogs.Seen)
@@ -129,10 +121,8 @@ Public Class EstimationTests
 
     <Fact>
     Public Sub FactorChoiceNeedsOneFactorPerRank()
-        Using form As New MainForm
-            form.Show()
-            Input(form, WriteSheet(Headings, Simulate(20, 1, Hazards)))
-        End Using
+        ' インプット sets the ranks and factors that the dialog shows.
+        Opened(WriteSheet(Headings, Simulate(20, 1, Hazards))).Dispose()
         ReDim DEL(0)
         Using choice As New 因子選択
             choice.Show()
@@ -164,9 +154,7 @@ Public Class EstimationTests
 
     ''' <summary>Reads the sheet and fills the arrays as 推計 does, then runs the search with these signs.</summary>
     Private Shared Function Search(ByVal rows As List(Of Double()), ByVal signs() As String, Optional ByRef seen As List(Of String) = Nothing) As 計算進捗状況
-        Using form As New MainForm
-            form.Show()
-            Input(form, WriteSheet(Headings, rows))
+        Using form = Opened(WriteSheet(Headings, rows))
             Using New Dialogs(Dialogs.Answer(DialogResult.Cancel))
                 form.bt_Estimate.PerformClick()
             End Using

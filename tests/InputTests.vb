@@ -28,9 +28,7 @@ Public Class InputTests
     <Fact>
     Public Sub InputCutsTheRanksAtTheFirstGap()
         Dim file = WriteSheet(Headings.Take(3).ToArray, {Record(1, 2, 1), Record(2, 2, 3), Record(1, 1, 2), Record(4, 5, 2), Record(5, 5, 1)})
-        Using form As New MainForm
-            form.Show()
-            Input(form, file)
+        Using form = Opened(file)
             Assert.Equal(2, JMAX)
             Assert.Equal(1, MMAX)
         End Using
@@ -63,9 +61,7 @@ Public Class InputTests
 
     <Fact>
     Public Sub CancelInTheFileDialogKeepsTheDataRead()
-        Using form As New MainForm
-            form.Show()
-            Input(form, WriteSheet(Headings.Take(3).ToArray, {Record(1, 2, 1), Record(2, 3, 2)}))
+        Using form = Opened(WriteSheet(Headings.Take(3).ToArray, {Record(1, 2, 1), Record(2, 3, 2)}))
             Using New Dialogs(Dialogs.Click("Cancel"))
                 form.bt_datainput.PerformClick()
             End Using

@@ -70,6 +70,14 @@ Friend Module TestData
         End Using
     End Function
 
+    ''' <summary>The main window, shown, after インプット has read the file.</summary>
+    Function Opened(ByVal file As String) As MainForm
+        Dim form As New MainForm
+        form.Show()
+        Input(form, file)
+        Return form
+    End Function
+
     ''' <summary>Which of インプット, 推計, 表示 and 保存 are enabled, as 1s and 0s.</summary>
     Function Steps(ByVal form As MainForm) As String
         Return String.Concat(Enumerable.Range(0, 4).Select(Function(i) If(form.Panel1.Controls(i).Enabled, "1", "0")))
