@@ -1,7 +1,7 @@
 Imports System.IO
 Imports NPOI.HSSF.UserModel
 
-''' <summary>Inspection sheets for the tests, written with NPOI as a user's .xls would be.</summary>
+''' <summary>Inspection sheets written with NPOI as a user's .xls would be, and the steps that drive the main window.</summary>
 Friend Module TestData
     ''' <summary>Writes the headings to row 1 and the rows below them; returns the file's path.</summary>
     Function WriteSheet(ByVal headings() As String, ByVal rows As IEnumerable(Of Double()), Optional ByVal sheetName As String = "Sheet1") As String
