@@ -177,14 +177,9 @@ Namespace AxMSChart20Lib
             End Set
         End Property
 
+        ''' <summary>A new grid of zeros; MainForm sets the counts before it sets the data.</summary>
         Private Sub ResizeValues(ByVal rows As Integer, ByVal cols As Integer)
-            Dim old(,) As Double = values
             ReDim values(Math.Max(rows, 1) - 1, Math.Max(cols, 1) - 1)
-            For i As Integer = 0 To Math.Min(old.GetUpperBound(0), values.GetUpperBound(0))
-                For j As Integer = 0 To Math.Min(old.GetUpperBound(1), values.GetUpperBound(1))
-                    values(i, j) = old(i, j)
-                Next
-            Next
         End Sub
 
         Private Function FontOf(ByVal t As MSChart20Lib.Title) As Font

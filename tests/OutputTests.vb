@@ -32,6 +32,13 @@ Public Class OutputTests
         conditions.btOutput.PerformClick()
     End Sub
 
+    ''' <summary>Presses 表示 and fills 出力条件 with these values.</summary>
+    Private Shared Sub View(ByVal form As MainForm, ByVal interval As String, ByVal periods As String, ByVal factor As String)
+        Using New Dialogs(Sub(f) Fill(f, interval, periods, factor))
+            form.bt_View.PerformClick()
+        End Using
+    End Sub
+
     Private Shared Function Table(ByVal grid As DataGrid) As DataTable
         Return CType(grid.DataSource, DataTable)
     End Function
@@ -39,9 +46,7 @@ Public Class OutputTests
     <Fact>
     Public Sub ViewForecastsTransitionsAndTheRankDistribution()
         Using form = Estimated()
-            Using New Dialogs(Sub(f) Fill(f, "2", "30", "5"))
-                form.bt_View.PerformClick()
-            End Using
+            View(form, "2", "30", "5")
             Assert.Equal("1111", Steps(form))
             Assert.Equal("推移間隔 ： 2年", form.lb_Interval.Text)
             Assert.Same(form.Tab推移, form.TabControl1.SelectedTab)
@@ -84,9 +89,7 @@ Public Class OutputTests
     <Fact>
     Public Sub ViewConditionsRefuseWrongValuesAndRestoreTheLastOnes()
         Using form = Estimated()
-            Using New Dialogs(Sub(f) Fill(f, "3", "10", "4"))
-                form.bt_View.PerformClick()
-            End Using
+            View(form, "3", "10", "4")
             Dim restored As String = ""
             Dim wrongValues As Action(Of Form) =
                 Sub(f)
@@ -121,9 +124,7 @@ Public Class OutputTests
             Using New Dialogs(Dialogs.Click("キャンセル"))
                 form.bt_View.PerformClick()
             End Using
-            Using New Dialogs(Sub(f) Fill(f, "1", "10", "5"))
-                form.bt_View.PerformClick()
-            End Using
+            View(form, "1", "10", "5")
             Assert.Equal("1111", Steps(form))
             Estimated(form)
             Dim interval As String = ""
@@ -142,9 +143,7 @@ Public Class OutputTests
     Public Sub SaveWritesTheThreeTablesToAWorkbook()
         Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".xls")
         Using form = Estimated()
-            Using New Dialogs(Sub(f) Fill(f, "1", "20", "5"))
-                form.bt_View.PerformClick()
-            End Using
+            View(form, "1", "20", "5")
             Using New Dialogs(Dialogs.Click("Cancel"))
                 form.bt_reserve.PerformClick()
             End Using
