@@ -278,7 +278,7 @@ error1:
     End Sub
     Private Sub 計算方法選択実行(ByRef BETA(,) As Double, ByRef TV(,) As Double,
                             ByRef OPTOBJ As Double, ByRef AIC As Double)
-        Dim sel, locate, k, iM As Integer
+        Dim sel, locate, k As Integer, iM As Double
         Dim f As Form = New 計算方法選択()
         Dim 計算進捗表示 As 計算進捗状況
         Dim response, response1 As DialogResult
@@ -361,12 +361,13 @@ error1:
                 Dim bl As Boolean
                 Likelihood(BETA, OPTOBJ, TV, bl)
                 If bl Then
-                    ' The penalty uses only the parameters kept, dimN minus the Ndel dropped.
-                    AIC = -2 * OPTOBJ + (dimN - Ndel)
+                    ' The penalty is twice the parameters kept, dimN minus the Ndel dropped.
+                    AIC = -2 * OPTOBJ + 2 * (dimN - Ndel)
                     process = 2
                 Else
                     System.Windows.Forms.MessageBox.Show("推計に失敗しました．")
                     lb_State.Text = "推計に失敗しました．"
+                    process = 1
                 End If
 
             Case Else
@@ -452,6 +453,8 @@ error1:
         Catch ex As Exception
             MessageBox.Show(ex.Message)
             stay = "出力条件を設定し直して下さい．"
+            process = 2
+            プロセスの表示(process)
             Exit Sub
         End Try
 

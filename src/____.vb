@@ -151,7 +151,7 @@ Partial Public Class 出力条件
                         Exit Sub
                     End If
 
-                    If CDbl(.Text) > MaxX(i + 2) Or CDbl(.Text) < MinX(i + 2) Then
+                    If Not IsNumeric(.Text) OrElse CDbl(.Text) > MaxX(i + 2) OrElse CDbl(.Text) < MinX(i + 2) Then
                         MessageBox.Show("範囲内の数字を入力してください")
                         .Text = Transfer(i, MyTrackBar(i).Value).ToString
                     Else
@@ -185,7 +185,7 @@ Partial Public Class 出力条件
     End Sub
 
     Private Sub tb_Interval_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tb_Interval.TextChanged
-        If Me.tb_Interval.Text <> "" Then
+        If IsNumeric(Me.tb_Interval.Text) Then
             Me.lb_interval.Text = CInt(Me.tb_Interval.Text).ToString
         End If
     End Sub
@@ -193,7 +193,7 @@ Partial Public Class 出力条件
     Private Sub 出力_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btOutput.Click
         Dim i As Integer
 
-        If Me.tb_Interval.Text = "" Or Me.tb_term.Text = "" Then
+        If Not IsNumeric(Me.tb_Interval.Text) Or Not IsNumeric(Me.tb_term.Text) Then
             MessageBox.Show("数値を入力してください．")
             Exit Sub
         End If
@@ -221,8 +221,8 @@ Partial Public Class 出力条件
 
     Private Function Itransfer(ByVal index As Integer, ByVal x As Double) As Integer
         ' Maps a factor value onto the 0..100 slider scale. For example, with MinX 0 and MaxX 4,
-        ' Kscale is 25, so x = 2.1 gives 52.5 + 0.5 = 53.
-        Itransfer = CInt((x - MinX(index + 2)) * Kscale(index) + 0.5)   'CIntの引数は、四捨五入でしてくれる（JAVAは、ただの切捨て）
+        ' Kscale is 25, so x = 2.2 gives 55 and x = 2.1 gives 52.5, which CInt rounds to 52.
+        Itransfer = CInt((x - MinX(index + 2)) * Kscale(index))   'CIntの引数は、四捨五入でしてくれる（JAVAは、ただの切捨て）
     End Function
 
     Private Function Transfer(ByVal index As Integer, ByVal ix As Integer) As Double

@@ -28,6 +28,7 @@ Public Class 因子選択
                 For ia = 1 To MMAX 'col=iaxis
                     If Not Reuse(ia, iy) Then
                         MyButton(iy - 1, ia - 1).Text = "不採用"
+                        MyButton(iy - 1, ia - 1).ForeColor = System.Drawing.Color.Red
                         Ncount = Ncount + 1
                     End If
                 Next ia

@@ -447,7 +447,9 @@ L2:     Next
         Dim K As Integer, J As Integer
         Dim reday As Double
         Array.Clear(THETA, 0, THETA.Length)
-        reday = 0 : MINT = IK
+        ' MINT becomes the stage of the smallest hazard, which keeps each separated exponent
+        ' -THETASA(n, MINT) * ZK in FIRST_DIFFERENTIAL at or below THETA(MINT) * ZK.
+        reday = 1.0E+20 : MINT = IK
         For K = IK To JK
             If K <> JMAX Then
                 For J = 1 To MMAX

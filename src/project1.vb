@@ -44,6 +44,11 @@ Public Class 計算進捗状況
         t.Abort()
     End Sub
 
+    ' Closing the window another way than キャンセル stops the search too.
+    Private Sub 計算進捗状況_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        StopThread(t)
+    End Sub
+
     Public Sub 最適探索(ByVal Nelement As Integer)
         '変数の定義
         '変数の定義---------------------------
@@ -73,15 +78,18 @@ Public Class 計算進捗状況
         ReDim cOPTTV((MMAX + 0), (JMAX - 1 + 0))
 
         Nmax = CInt(2 ^ Nelement)
-        Nmax = 300
 
         Array.Clear(flgDel, 0, flgDel.Length)
 
-        With ProgressBar1
-            .Minimum = 0
-            .Maximum = Nmax ' Count
-            .Value = 0
-        End With
+        ' The dialog's controls belong to the thread that showed it, so this thread changes them
+        ' through Invoke.
+        Me.Invoke(Sub()
+                      With ProgressBar1
+                          .Minimum = 0
+                          .Maximum = Nmax ' Count
+                          .Value = 0
+                      End With
+                  End Sub)
 
         Process(0, Nmax, 0)
 
@@ -166,8 +174,8 @@ Public Class 計算進捗状況
 
 
                 K = K + 1
-                ' For example, xStz -50, dimN 10 and Ndel 4 give 106.
-                AICnew = (-2 * xStz + (dimN - Ndel))
+                ' For example, xStz -50, dimN 10 and Ndel 4 give 112.
+                AICnew = (-2 * xStz + 2 * (dimN - Ndel))
 
                 ' Using >= lets a later trial with an equal value replace the stored one.
                 If cAIC >= AICnew Then
@@ -189,15 +197,15 @@ Public Class 計算進捗状況
 NextStep:
             Process(T_K, Nmax, K)
 
-            Me.lbProcess.Update()
-            Me.lbConverge.Update()
+            Me.Invoke(New MethodInvoker(AddressOf Me.lbProcess.Update))
+            Me.Invoke(New MethodInvoker(AddressOf Me.lbConverge.Update))
 
         Next
 
         Process(Nmax, Nmax, K)
 
         System.Windows.Forms.Application.DoEvents()
-        MessageBox.Show(Nmax.ToString() & "回中" & K.ToString() & "回成功")
+        Me.Invoke(Sub() MessageBox.Show(Nmax.ToString() & "回中" & K.ToString() & "回成功"))
 
         ' DEL holds the last trial here, so the best one is restored.
         If Convergence = True Then
@@ -206,15 +214,19 @@ NextStep:
             DEL = DEL_temp.Clone()
 
 
-            Me.DialogResult = DialogResult.OK
+            Me.Invoke(Sub() Me.DialogResult = DialogResult.OK)
         Else
-            Me.DialogResult = DialogResult.No
+            Me.Invoke(Sub() Me.DialogResult = DialogResult.No)
         End If
 
 
     End Sub
 
     Private Sub Process(ByVal iprocess As Integer, ByVal imax As Integer, ByVal isuccess As Integer)
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of Integer, Integer, Integer)(AddressOf Process), iprocess, imax, isuccess)
+            Exit Sub
+        End If
         Me.Text = CInt((iprocess * 100) / (imax)).ToString() + "％完了しました"
         Me.ProgressBar1.Value = iprocess
         Me.lbProcess.Text = iprocess.ToString() + " / " + imax.ToString() + "が終了しました"

@@ -9,6 +9,8 @@ Namespace Excel
     <ProgId("Excel.Application")>
     Public Class Application
         Public ReadOnly Workbooks As New Workbooks
+        ''' <summary>Kept only: this stand-in asks nothing, as Excel does when this is False.</summary>
+        Public DisplayAlerts As Boolean = True
 
         Public Sub Quit()
         End Sub
@@ -58,6 +60,12 @@ Namespace Excel
         Default Public ReadOnly Property Item(ByVal index As Integer) As Worksheet
             Get
                 Return List(index - 1)
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return List.Count
             End Get
         End Property
 
@@ -113,7 +121,9 @@ Namespace Excel
             End Get
         End Property
 
+        ''' <summary>As in Excel, a range has at least one row and one column.</summary>
         Public Function Resize(ByVal rowCount As Integer, ByVal columnCount As Integer) As Range
+            If rowCount < 1 OrElse columnCount < 1 Then Throw New ArgumentException("A range needs at least one row and one column.")
             Return New Range(sheet, top, left, rowCount, columnCount)
         End Function
 

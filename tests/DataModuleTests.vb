@@ -56,4 +56,14 @@ Public Class DataModuleTests
             AssertSheet(five, i, Sample(names(i), i + 1))
         Next
     End Sub
+
+    <Fact>
+    Public Sub TablesWithoutRowsKeepTheirHeadings()
+        AssertSheet(Saved(Sub(file) xls_from_table(file, Sample("因子", 0))), 0, Sample("因子", 0))
+        Dim tables = {Sample("A", 0), Sample("B", 2)}
+        Dim book = Saved(Sub(file) xls_from_table_adding_sheet(file, tables, {"一", "二"}, 2))
+        For i = 0 To 1
+            AssertSheet(book, i, tables(i))
+        Next
+    End Sub
 End Class

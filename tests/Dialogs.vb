@@ -13,6 +13,8 @@ Friend Class Dialogs
     Private ReadOnly known As New HashSet(Of Form)
     ''' <summary>The title and texts of each form answered, in order.</summary>
     Public ReadOnly Seen As New List(Of String)
+    ''' <summary>The first exception an answer met; its form is closed and Dispose throws it.</summary>
+    Private failure As Exception
 
     Public Sub New(ByVal ParamArray answers() As Action(Of Form))
         For Each f As Form In Application.OpenForms
@@ -38,8 +40,17 @@ Friend Class Dialogs
             Seen.Add(f.Text & "|" & String.Join("|", texts))
             ' Run after this tick, so that a dialog the answer opens gets its own ticks.
             Dim answer As Action(Of Form) = If(answers.Count > 0, answers.Dequeue(), Sub(x) If x.Modal Then x.Close())
-            f.BeginInvoke(answer, f)
+            f.BeginInvoke(New Action(Of Action(Of Form), Form)(AddressOf Run), answer, f)
         Next
+    End Sub
+
+    Private Sub Run(ByVal answer As Action(Of Form), ByVal f As Form)
+        Try
+            answer(f)
+        Catch ex As Exception
+            If failure Is Nothing Then failure = ex
+            f.Close()
+        End Try
     End Sub
 
     ''' <summary>Clicks the button with this text on the form.</summary>
@@ -63,5 +74,6 @@ Friend Class Dialogs
 
     Public Sub Dispose() Implements IDisposable.Dispose
         timer.Dispose()
+        If failure IsNot Nothing Then Throw New InvalidOperationException("An answer failed: " & failure.Message, failure)
     End Sub
 End Class

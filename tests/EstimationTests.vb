@@ -29,10 +29,10 @@ Public Class EstimationTests
         Return marks
     End Function
 
-    ''' <summary>Log-likelihood and AIC are shown floored, so AIC = -2·LL + k holds within 2.</summary>
+    ''' <summary>Log-likelihood and AIC are shown floored, so AIC = -2·LL + 2k holds within 2.</summary>
     Private Shared Sub AssertAic(ByVal form As MainForm, ByVal parameterCount As Integer)
         Dim logLikelihood As Integer = CInt(form.lbLike.Text)
-        Assert.InRange(CInt(form.lbAIC.Text), -2 * logLikelihood + parameterCount - 2, -2 * logLikelihood + parameterCount)
+        Assert.InRange(CInt(form.lbAIC.Text), -2 * logLikelihood + 2 * parameterCount - 2, -2 * logLikelihood + 2 * parameterCount)
     End Sub
 
     Private Shared Sub AssertEstimated(ByVal form As MainForm, ByVal seen As List(Of String))
@@ -48,17 +48,22 @@ Public Class EstimationTests
                                                Dialogs.Find(f, "制限なし").PerformClick()
                                                Dialogs.Find(f, "計算スタート").PerformClick()
                                            End Sub
-            Using dialogs As New Dialogs(Dialogs.Click("全自動"), signs, Dialogs.Answer(DialogResult.OK), Sub(f) Return,
+            ' The progress dialog's labels change on the thread that shows it, not the search's.
+            Dim threads As New HashSet(Of Integer)
+            Dim progress As Action(Of Form) = Sub(f) AddHandler CType(f, 計算進捗状況).lbProcess.TextChanged, Sub() threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+            Using dialogs As New Dialogs(Dialogs.Click("全自動"), signs, Dialogs.Answer(DialogResult.OK), progress,
                                          Dialogs.Answer(DialogResult.OK), Dialogs.Answer(DialogResult.OK))
                 form.bt_Estimate.PerformClick()
-                Assert.Contains("300回中", dialogs.Seen(4))
+                ' Two factors over three ranks give 2 ^ 6 choices, each tried once.
+                Assert.Contains("64回中", dialogs.Seen(4))
                 AssertEstimated(form, dialogs.Seen)
             End Using
+            Assert.Equal({Threading.Thread.CurrentThread.ManagedThreadId}, threads)
             Assert.Equal({"＋", "制限なし"}, Sign)
             Assert.Equal("oox" & "oox" & "oox", AssertNearHazards(Parameters(form), Hazards))
             Assert.True(cOPTTV.Cast(Of Double).All(Function(t) t = 0 OrElse Math.Abs(t) >= 2))
             Assert.Equal({0, 3, 6, 9}, DEL)
-            Assert.Equal(-2 * cOPTOBJ + (dimN - Ndel), cAIC, 9)
+            Assert.Equal(-2 * cOPTOBJ + 2 * (dimN - Ndel), cAIC, 9)
             Assert.Equal(Int(cAIC).ToString, form.lbAIC.Text)
         End Using
     End Sub
@@ -71,6 +76,35 @@ Public Class EstimationTests
             End Using
             Assert.Equal("1100", Steps(form))
             Assert.Equal("推計が可能です．", form.lb_State.Text)
+
+            ' Closing the window instead stops the search as well.
+            Dim search As Threading.Thread = Nothing
+            Dim closeWindow As Action(Of Form) = Sub(f)
+                                                     search = CType(f.GetType().GetField("t", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f), Threading.Thread)
+                                                     f.Close()
+                                                 End Sub
+            Using New Dialogs(Dialogs.Click("全自動"), Dialogs.Click("計算スタート"), Dialogs.Answer(DialogResult.OK), closeWindow)
+                form.bt_Estimate.PerformClick()
+            End Using
+            Assert.True(search.Join(2000))
+            Assert.Equal("1100", Steps(form))
+        End Using
+    End Sub
+
+    ''' <summary>Six factors over five ranks: the rough count (2 ^ 7 - 1) ^ 5 is past the Integer range.</summary>
+    <Fact>
+    Public Sub FullSearchTellsTheCountForManyFactors()
+        Dim hazards(6, 3) As Double
+        For i = 0 To 3
+            hazards(0, i) = 0.1 * (i + 1)
+        Next
+        Dim factors = Enumerable.Range(1, 6).Select(Function(m) "因子" & m)
+        Using form = Opened(WriteSheet(Headings.Take(3).Concat(factors).ToArray, Simulate(100, 3, hazards)))
+            Using dialogs As New Dialogs(Dialogs.Click("全自動"), Dialogs.Click("計算スタート"), Dialogs.Answer(DialogResult.Cancel))
+                form.bt_Estimate.PerformClick()
+                Assert.Contains("１回の計算時間の約33038369407倍かかります。", dialogs.Seen(2))
+            End Using
+            Assert.Equal("1100", Steps(form))
         End Using
     End Sub
 
@@ -116,6 +150,16 @@ Public Class EstimationTests
             End Using
             Assert.Same(before, Parameters(form))
             Assert.Equal("1110", Steps(form))
+
+            ' Rank 2 always reaches rank 3, so its hazard has no finite estimate and the fit fails;
+            ' 推計 stays open after the unsaved result was let go.
+            Dim unfit = Enumerable.Range(0, 100).Select(Function(i) If(i < 50, Record(1, 1, 1 + i Mod 5), If(i < 70, Record(1, 3, 2 + 2 * (i Mod 2)), Record(2, 3, 1 + i Mod 3))))
+            Input(form, WriteSheet(Headings.Take(3).ToArray, unfit))
+            Using dialogs As New Dialogs(Dialogs.Answer(DialogResult.OK), Dialogs.Click("全自動"), Dialogs.Answer(DialogResult.OK))
+                form.bt_Estimate.PerformClick()
+                Assert.Contains("推計に失敗しました．", dialogs.Seen.Last())
+            End Using
+            Assert.Equal("1100", Steps(form))
         End Using
     End Sub
 
@@ -152,7 +196,7 @@ Public Class EstimationTests
         End Using
     End Sub
 
-    ''' <summary>Reads the sheet and fills the arrays as 推計 does, then runs the search with these signs.</summary>
+    ''' <summary>Reads the sheet and fills the arrays as 推計 does, then runs the search in its dialog with these signs.</summary>
     Private Shared Function Search(ByVal rows As List(Of Double()), ByVal signs() As String, Optional ByRef seen As List(Of String) = Nothing) As 計算進捗状況
         Using form = Opened(WriteSheet(Headings, rows))
             Using New Dialogs(Dialogs.Answer(DialogResult.Cancel))
@@ -162,8 +206,8 @@ Public Class EstimationTests
         signs.CopyTo(Sign, 0)
         blCulmethod = True
         Dim progress As New 計算進捗状況
-        Using dialogs As New Dialogs(Dialogs.Answer(DialogResult.OK))
-            progress.最適探索((JMAX - 1) * (MMAX - 1))
+        Using dialogs As New Dialogs(Sub(f) Return, Dialogs.Answer(DialogResult.OK))
+            progress.ShowDialog()
             seen = dialogs.Seen
         End Using
         Return progress
@@ -185,7 +229,7 @@ Public Class EstimationTests
         Dim seen As List(Of String) = Nothing
         Using progress = Search(Simulate(12, 1, Hazards), {"制限なし", "制限なし"}, seen)
             Assert.Equal(DialogResult.No, progress.DialogResult)
-            Assert.Contains("300回中0回成功", seen.Single())
+            Assert.Contains("64回中0回成功", seen.Last())
         End Using
     End Sub
 End Class

@@ -98,21 +98,27 @@ Public Class OutputTests
                     restored = conditions.tb_Interval.Text & "," & conditions.tb_term.Text & "," & factor.Text
                     Fill(f, "", "10", "4")
                     Fill(f, "3", "0", "4")
-                    factor.Focus()
-                    factor.Text = "99"
-                    conditions.tb_term.Focus()
-                    restored &= "," & factor.Text
+                    Fill(f, "-", "10", "4")
+                    For Each typed In {"abc", "99"}
+                        factor.Focus()
+                        factor.Text = typed
+                        conditions.tb_term.Focus()
+                        restored &= "," & factor.Text
+                    Next
                     conditions.btCancel.PerformClick()
                 End Sub
-            Using dialogs As New Dialogs(wrongValues, Dialogs.Answer(DialogResult.OK), Dialogs.Answer(DialogResult.OK), Dialogs.Answer(DialogResult.OK))
+            Using dialogs As New Dialogs(wrongValues, Dialogs.Answer(DialogResult.OK), Dialogs.Answer(DialogResult.OK), Dialogs.Answer(DialogResult.OK),
+                                         Dialogs.Answer(DialogResult.OK), Dialogs.Answer(DialogResult.OK))
                 form.bt_View.PerformClick()
                 Assert.Contains("数値を入力してください．", dialogs.Seen(1))
                 Assert.Contains("正しく入力してください．", dialogs.Seen(2))
-                Assert.Contains("範囲内の数字を入力してください", dialogs.Seen(3))
+                Assert.Contains("数値を入力してください．", dialogs.Seen(3))
+                Assert.Contains("範囲内の数字を入力してください", dialogs.Seen(4))
+                Assert.Contains("範囲内の数字を入力してください", dialogs.Seen(5))
             End Using
             Dim parts = restored.Split(","c)
             Assert.Equal({"3", "10", "4"}, parts.Take(3))
-            Assert.InRange(CDbl(parts(3)), MinX(2), MaxX(2))
+            Assert.All(parts.Skip(3), Sub(p) Assert.InRange(CDbl(p), MinX(2), MaxX(2)))
             Assert.Equal("1110", Steps(form))
         End Using
     End Sub
