@@ -44,7 +44,7 @@ Public Class 計算進捗状況
         t.Abort()
     End Sub
 
-    ' Closing the window another way than キャンセル stops the search too.
+    ' However the window closes, the search stops with it; a finished search is left as it is.
     Private Sub 計算進捗状況_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
         StopThread(t)
     End Sub
