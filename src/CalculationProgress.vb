@@ -19,8 +19,6 @@ Public Class 計算進捗状況
     Private Sub 計算進捗状況_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Label2.Visible = False
         Label3.Visible = False
-        Dim Nelement As Integer
-        Nelement = (JMAX - 1) * (MMAX - 1)
         lbState.Text = "すべての可能性について試算中です..."
 
         t = New Thread(AddressOf DoSomething)

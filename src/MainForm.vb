@@ -130,7 +130,6 @@ error1:
         ' ===================　点検データとその構造の判定　============
         Dim ColumnsCount As Integer = ds.Tables(0).Columns.Count
         Dim Tname(ColumnsCount - 1) As String
-        Dim istay1 As Integer
 
         If ColumnsCount < 3 Then
             stay = "必須データ項目が不足しています"
@@ -147,7 +146,7 @@ error1:
         MMAX = ColumnsCount - 2
         Call ReDimMMAX()
 
-        Dim i, iJ, istay2, nSum As Integer
+        Dim i, iJ, nSum As Integer
         For i = 0 To ColumnsCount - 1
             Tname(i) = dvw.Table.Columns(i).ColumnName
         Next
@@ -225,7 +224,7 @@ error1:
         bltb出力 = False
         Dim aic, optobj As Double
         Dim OPTBETA(,), OPTTV(,) As Double
-        Dim i, k, dimN, iChiwari, iM As Integer
+        Dim i, k As Integer
 
         With dv点検履歴
             Dim sSort As String = .Table.Columns(0).ColumnName
@@ -278,10 +277,10 @@ error1:
     End Sub
     Private Sub 計算方法選択実行(ByRef BETA(,) As Double, ByRef TV(,) As Double,
                             ByRef OPTOBJ As Double, ByRef AIC As Double)
-        Dim sel, locate, k As Integer, iM As Double
+        Dim sel As Integer, iM As Double
         Dim f As Form = New 計算方法選択()
         Dim 計算進捗表示 As 計算進捗状況
-        Dim response, response1 As DialogResult
+        Dim response As DialogResult
 
         f.ShowDialog()
         Select Case f.DialogResult
@@ -376,7 +375,7 @@ error1:
     End Sub
     Private Sub MakeParameterTable(ByVal BETA(,) As Double, ByVal TV(,) As Double)
 
-        Dim i, j, itV, iDel As Integer
+        Dim i, j, itV As Integer
         Dim dr As DataRow
 
         tb推計パラメータ = New DataTable
@@ -477,8 +476,7 @@ error1:
         lb_Interval.Text = "推移間隔 ： " & ofTerm.tb_Interval.Text & "年"
     End Sub
     Private Sub MakeOutputTable()
-        Dim I, j As Integer
-        Dim dr As DataRow
+        Dim I As Integer
 
         tb推移確率 = New DataTable
         With tb推移確率
@@ -623,7 +621,7 @@ error1:
         ' =====================================================================================
         ' 推移確率データから構成された健全度のヒストグラムを作成する
         ' =====================================================================================
-        Dim i, j, k, iJ As Integer
+        Dim i, j, iJ As Integer
         Dim Ratio(zTerm, JMAX - 1), RatioSum(zTerm, JMAX - 1) As Integer
         Dim gTermName() As String
         Dim Title, xTitle, yTitle As String
@@ -786,7 +784,6 @@ error1:
     Private Sub シミュレーション結果保存(ByRef stay As String)
         Dim i As Integer
         Dim stb(2) As DataTable
-        Dim hantei As Boolean
         Dim ssheetname(2) As String
         For i = 0 To 2
             stb(i) = New DataTable
@@ -825,12 +822,11 @@ error1:
     ''' index n enables buttons 0..n and disables the rest. An index of -1 disables all four.
     ''' </summary>
     Private Sub プロセスの表示(ByVal index As Integer)
-        Dim i, itab As Integer
+        Dim i As Integer
         With Me.Panel1.Controls
             For i = 0 To index
                 .Item(i).Enabled = True
             Next
-            itab = .Count
             For i = index + 1 To 3
                 .Item(i).Enabled = False
             Next

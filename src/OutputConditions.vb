@@ -65,13 +65,11 @@ Partial Public Class 出力条件
 
         Dim TotalWidth As Integer
         Dim TotalHight As Integer
-        Dim Hight_ As Integer
         Dim topLabel As Integer = 16
         Dim topMyTextBox As Integer = 352
         Dim TopMyTrackBar As Integer = 112
         Dim confidaceLevel As Integer = 216
         Dim lengthSideH As Integer = 56
-        Dim tempDouble As Double
 
         For i = 0 To MMAX - 2
             Mylabel(i) = New Label

@@ -3,7 +3,6 @@ Option Explicit On
 Module mathModule
     Dim ErrorNo As Integer '0:ノーエラー
 
-    Dim BETA(,) As Double
     Dim THETA() As Double
     Dim THETASA(,) As Double
     Dim alpha As Double
