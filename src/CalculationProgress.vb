@@ -66,14 +66,14 @@ Public Class 計算進捗状況
 
 
         '全探索
-        ReDim TV((MMAX + 0), (JMAX - 1 + 0))
-        ReDim Beta((MMAX + 0), (JMAX - 1 + 0))
+        ReDim TV(MMAX, JMAX - 1)
+        ReDim Beta(MMAX, JMAX - 1)
         ' Elements whose flag is False go into DEL, and only True elements face the t and sign
         ' checks; all flags start False.
-        Dim flgDel(CInt(Nelement - 1)) As Boolean
+        Dim flgDel(Nelement - 1) As Boolean
 
-        ReDim cOPTBETA((MMAX + 0), (JMAX - 1 + 0))
-        ReDim cOPTTV((MMAX + 0), (JMAX - 1 + 0))
+        ReDim cOPTBETA(MMAX, JMAX - 1)
+        ReDim cOPTTV(MMAX, JMAX - 1)
 
         Nmax = CInt(2 ^ Nelement)
 
@@ -122,7 +122,7 @@ Public Class 計算進捗状況
             For T_I = 0 To Nelement - 1
                 If flgDel(T_I) = False Then
                     ' With MMAX 4, index 5 gives I 1, J 4 and a DEL value of 8.
-                    J = (T_I + 1 - 1) Mod (MMAX - 1)
+                    J = T_I Mod (MMAX - 1)
                     I = CInt((T_I - J) / (MMAX - 1))
                     J = J + 2
                     Ndel = Ndel + 1

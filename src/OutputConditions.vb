@@ -51,7 +51,7 @@ Partial Public Class 出力条件
             Next
 
         Else    '出力条件のデフォルトは、TermInterval＝１年
-            Me.lb_interval.Text = CStr(1)
+            Me.lb_interval.Text = "1"
         End If
 
     End Sub
@@ -207,7 +207,7 @@ Partial Public Class 出力条件
         For i = 0 To MMAX - 2
             ' Reads the text boxes rather than the sliders, so typed values keep precision finer
             ' than one slider step.
-            outputX(i + 2) = CDbl(CStr(Me.MyTextBox(i).Text))
+            outputX(i + 2) = CDbl(Me.MyTextBox(i).Text)
         Next
         ' Once set, later openings restore outputZ, NTerm and outputX.
         bl出力条件 = True

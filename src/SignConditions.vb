@@ -85,7 +85,7 @@ Public Class 符号条件
         bt_Select.Location = New Point(Int(w / 2) - 64 - 16, h - 70)
         bt_Cancel.Location = New Point(Int(w / 2) + 16, h - 70)
         'lb_コメント
-        lb_Comment.Location = New Point((Int(w - 200) / 2), 16)
+        lb_Comment.Location = New Point((w - 200) / 2, 16)
     End Sub
 
     ''' <summary>
