@@ -21,12 +21,12 @@ Public Class 計算進捗状況
         Label3.Visible = False
         lbState.Text = "すべての可能性について試算中です..."
 
-        t = New Thread(AddressOf DoSomething)
+        t = New Thread(AddressOf RunSearch)
         t.Start()
 
     End Sub
 
-    Private Sub DoSomething()
+    Private Sub RunSearch()
         Dim Nelement As Integer
         Nelement = (JMAX - 1) * (MMAX - 1)
         最適探索(Nelement)

@@ -44,8 +44,8 @@ Public Class 因子選択
         Dim abutton_xdis As Integer
         Dim abutton_ydis As Integer
         Dim ReuseLabel_x As Integer
+        Dim abutton_x As Integer
         Dim ReuseLabel_y As Integer
-        Dim ReuseLabel_x_dis As Integer
         Dim ia, iy As Integer
 
         ' Only rows 0 to JMAX-2 are created, one per soundness grade 1 to JMAX-1.
@@ -56,8 +56,8 @@ Public Class 因子選択
         alabel_xdis = 112
         alabel_ydis = 24
         ReuseLabel_x = 24
-        ReuseLabel_y = 120
-        ReuseLabel_x_dis = 56
+        abutton_x = 120
+        ReuseLabel_y = 56
         abutton_xdis = 112
         abutton_ydis = 48
 
@@ -76,7 +76,7 @@ Public Class 因子選択
         For iy = 0 To JMAX - 2
             Mylabel(iy) = New System.Windows.Forms.Label
             With Mylabel(iy)
-                .Location = New System.Drawing.Point(ReuseLabel_x, ReuseLabel_x_dis + iy * abutton_ydis)
+                .Location = New System.Drawing.Point(ReuseLabel_x, ReuseLabel_y + iy * abutton_ydis)
                 .Name = "MyLabel" & iy.ToString
                 .Size = New System.Drawing.Size(80, 40)
                 .Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
@@ -93,7 +93,7 @@ Public Class 因子選択
                     AddHandler .Click, AddressOf ボタンクリック
                     ' Buttons share the row y of their grade label. For example, iy=1, ia=2 gives
                     ' (344, 104).
-                    .Location = New System.Drawing.Point(ReuseLabel_y + ia * abutton_xdis, ReuseLabel_x_dis + iy * abutton_ydis)
+                    .Location = New System.Drawing.Point(abutton_x + ia * abutton_xdis, ReuseLabel_y + iy * abutton_ydis)
                     .Name = "MyButton" & iy.ToString & ia.ToString
                     .Size = New System.Drawing.Size(80, 40)
                     .Font = New System.Drawing.Font("MS UI Gothic", 11.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
@@ -105,8 +105,8 @@ Public Class 因子選択
         Next iy
 
         ' For MMAX=3 the width is 120+224+80+24=448. For JMAX=5 the height is 56+144+120=320.
-        width = ReuseLabel_y + (MMAX - 1) * abutton_xdis + 80 + ReuseLabel_x
-        high = ReuseLabel_x_dis + (JMAX - 2) * abutton_ydis + 120
+        width = abutton_x + (MMAX - 1) * abutton_xdis + 80 + ReuseLabel_x
+        high = ReuseLabel_y + (JMAX - 2) * abutton_ydis + 120
         Me.Size = New System.Drawing.Size(width, high)
         bt_Select.Location = New System.Drawing.Point(Int(width * 1 / 5), high - 70)
         bt_Cancel.Location = New System.Drawing.Point(Int(width * 3 / 5), high - 70)

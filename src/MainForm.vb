@@ -48,7 +48,7 @@ Public Class MainForm
     ' ====================================
     ' 初期画面設定
     ' ====================================
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Chart_Stay.Visible = False
         pl_element.Visible = False
         process = 0

@@ -64,18 +64,18 @@ Partial Public Class 出力条件
         ReDim MyTextBox(MMAX - 2)
 
         Dim TotalWidth As Integer
-        Dim TotalHight As Integer
-        Dim topLabel As Integer = 16
-        Dim topMyTextBox As Integer = 352
-        Dim TopMyTrackBar As Integer = 112
-        Dim confidaceLevel As Integer = 216
+        Dim TotalHeight As Integer
+        Dim leftLabel As Integer = 16
+        Dim leftMyTextBox As Integer = 352
+        Dim leftMyTrackBar As Integer = 112
+        Dim topRow As Integer = 216
         Dim lengthSideH As Integer = 56
 
         For i = 0 To MMAX - 2
             Mylabel(i) = New Label
             With Mylabel(i)
                 .Font = New System.Drawing.Font("MS UI Gothic", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-                .Location = New System.Drawing.Point(topLabel, confidaceLevel + i * lengthSideH)
+                .Location = New System.Drawing.Point(leftLabel, topRow + i * lengthSideH)
                 .Name = "MyLabel" & i.ToString
                 .Size = New System.Drawing.Size(88, 23)
                 .Text = FactorName(i + 1)
@@ -90,7 +90,7 @@ Partial Public Class 出力条件
                 ' The handler finds its row by control Name, so renaming "MyTextBox" & i breaks
                 ' the lookup.
                 AddHandler .Leave, AddressOf ToOutside
-                .Location = New System.Drawing.Point(topMyTextBox, confidaceLevel + i * lengthSideH)
+                .Location = New System.Drawing.Point(leftMyTextBox, topRow + i * lengthSideH)
                 .Name = "MyTextBox" & i.ToString
                 .Size = New System.Drawing.Size(64, 19)
                 .Text = ""
@@ -103,7 +103,7 @@ Partial Public Class 出力条件
             MyTrackBar(i) = New TrackBar
             With MyTrackBar(i)
                 AddHandler .Scroll, AddressOf TrackBarScroll
-                .Location = New System.Drawing.Point(TopMyTrackBar, confidaceLevel - 8 _
+                .Location = New System.Drawing.Point(leftMyTrackBar, topRow - 8 _
                                                                 + i * lengthSideH)
                 ' TrackBarScroll finds its row by this Name.
                 .Name = "MyTrackBar" & i.ToString
@@ -127,10 +127,10 @@ Partial Public Class 出力条件
         TotalWidth = 480                                                        '変更不要（X軸は横長である必要がないため、変更していない）
         ' Rows are 56 apart from y = 216. For example, MMAX = 3 gives 216 + 112 + 96 = 424, with
         ' the buttons at y = 328.
-        TotalHight = confidaceLevel + (MMAX - 1) * lengthSideH + 96
-        Me.Size = New System.Drawing.Size(TotalWidth, TotalHight)
-        Me.btOutput.Location = New System.Drawing.Point(CInt(Int(TotalWidth * 1 / 5)), TotalHight - 96)
-        Me.btCancel.Location = New System.Drawing.Point(CInt(Int(TotalWidth * 3 / 5)), TotalHight - 96)
+        TotalHeight = topRow + (MMAX - 1) * lengthSideH + 96
+        Me.Size = New System.Drawing.Size(TotalWidth, TotalHeight)
+        Me.btOutput.Location = New System.Drawing.Point(CInt(Int(TotalWidth * 1 / 5)), TotalHeight - 96)
+        Me.btCancel.Location = New System.Drawing.Point(CInt(Int(TotalWidth * 3 / 5)), TotalHeight - 96)
 
     End Sub
 

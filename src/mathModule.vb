@@ -444,11 +444,11 @@ L2:     Next
     End Function
     Private Sub THETAVALUE(ByVal IK As Integer, ByVal JK As Integer, ByVal XK(,) As Double, ByVal BETA(,) As Double)
         Dim K As Integer, J As Integer
-        Dim reday As Double
+        Dim THETAMIN As Double
         Array.Clear(THETA, 0, THETA.Length)
         ' MINT becomes the stage of the smallest hazard, which keeps each separated exponent
         ' -THETASA(n, MINT) * ZK in FIRST_DIFFERENTIAL at or below THETA(MINT) * ZK.
-        reday = 1.0E+20 : MINT = IK
+        THETAMIN = 1.0E+20 : MINT = IK
         For K = IK To JK
             If K <> JMAX Then
                 For J = 1 To MMAX
@@ -456,7 +456,7 @@ L2:     Next
                 Next
                 ' A negative hazard invalidates the model; THETASA is not refreshed.
                 If THETA(K) < 0 Then ErrorNo = 4 : Exit Sub
-                If reday > THETA(K) Then reday = THETA(K) : MINT = K
+                If THETAMIN > THETA(K) Then THETAMIN = THETA(K) : MINT = K
             End If
         Next
         Call value_difference(THETASA, THETA, IK, JK)
