@@ -25,7 +25,6 @@ Public Class MainForm
     ' =========  共有データ========================
     Dim process As Integer
     Dim bl保存, bltb出力 As Boolean
-    Dim OPTBETA(,) As Double
 
     Private Sub ReDimMMAX()
         ' ReDim drops earlier contents, so the output conditions of an earlier sheet are no longer
